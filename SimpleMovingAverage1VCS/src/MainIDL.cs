@@ -23,24 +23,24 @@ namespace SimpleMovingAverage1VCS
                 itSelf.Success = false;
                 return (0);
             }
-            int k1 = param;
-            int k2 = param + 1;
-            int k3 = param + 2;
-            int count = Convert.ToInt32(heap.get_Value(k1));
-            int next = Convert.ToInt32(heap.get_Value(k2));
-            double sum = heap.get_Value(k3);
+            int countSlot = param;
+            int nextSlot = param + 1;
+            int sumSlot = param + 2;
+            int count = Convert.ToInt32(heap.get_Value(countSlot));
+            int next = Convert.ToInt32(heap.get_Value(nextSlot));
+            double sum = heap.get_Value(sumSlot);
             if (count >= param)
                 sum -= heap.get_Value(next);
             else
-                heap.set_Value(k1, ++count);
+                heap.set_Value(countSlot, ++count);
             double tick = data1.get_Value(0);
             heap.set_Value(next, tick);
             sum += tick;
-            heap.set_Value(k3, sum);
+            heap.set_Value(sumSlot, sum);
             ++next;
             if (next >= param)
                 next = 0;
-            heap.set_Value(k2, next);
+            heap.set_Value(nextSlot, next);
             if (count >= param)
                 itSelf.set_Plot(1, sum / param);
             else
