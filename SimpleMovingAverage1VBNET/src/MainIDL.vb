@@ -10,7 +10,7 @@ Public Class MainIDL
     Implements IIDLIndicator
 
     Public Function IDLCallEx(ByVal NTIndicatorObjects As NTIndicatorObjects) As Double Implements IIDLIndicator.IDLCallEx
-        Dim SumOfLast, LastSave, PeriodsCount, StartOfList, ListOffset As Integer
+        Dim SumSlot, SavedCount, PeriodsCount, CountSlot, ListOffset As Integer
         Dim LastData, Sum As Double
         'requested objects are..
         Dim Heap As IHeapObj
@@ -40,18 +40,18 @@ Public Class MainIDL
         End If
 
         With NTLib
-            StartOfList = PeriodsCount
+            CountSlot = PeriodsCount
             ListOffset = PeriodsCount + 1
-            SumOfLast = PeriodsCount + 2
+            SumSlot = PeriodsCount + 2
 
             ' The heap holds doubles, so the count and index are rounded back to integers.
-            LastSave = CInt(.Round(Heap(StartOfList)))
+            SavedCount = CInt(.Round(Heap(CountSlot)))
             ListOffset = CInt(.Round(Heap(ListOffset)))
 
-            Sum = Heap(SumOfLast)
-            If (LastSave < PeriodsCount) Then
-                LastSave = LastSave + 1
-                Heap(StartOfList) = LastSave
+            Sum = Heap(SumSlot)
+            If (SavedCount < PeriodsCount) Then
+                SavedCount = SavedCount + 1
+                Heap(CountSlot) = SavedCount
             Else
                 ' Once full, the write slot holds the oldest value; removing it before overwriting
                 ' keeps Sum equal to the window total.
@@ -62,7 +62,7 @@ Public Class MainIDL
             LastData = Data1(0)
             Heap(ListOffset) = LastData
             Sum = Sum + LastData
-            Heap(SumOfLast) = Sum
+            Heap(SumSlot) = Sum
             'increment offset
             ListOffset = ListOffset + 1
             ' Wrap the ring; with N=3 the index runs 0,1,2,0.
@@ -72,7 +72,7 @@ Public Class MainIDL
             Heap(PeriodsCount + 1) = ListOffset
 
             ' With N=3 and values 1,2,3, the third call plots 2.
-            If (LastSave >= PeriodsCount) Then
+            If (SavedCount >= PeriodsCount) Then
                 'enough data, assign an average value to the first output
                 ItSelf.Plot(1) = Sum / PeriodsCount
             Else
