@@ -2,7 +2,6 @@
 Public Class MainIDL
 Implements NeoTicker.IIDLIndicator
 Public Function IDLCallEx(ByVal NTIndicatorObjects As NeoTicker.NTIndicatorObjects) As Double Implements NeoTicker.IIDLIndicator.IDLCallEx
-Dim CalculatedValue As Double = 0
 Dim Param1 As NeoTicker.IParamObj
 Dim ItSelf As NeoTicker.IItselfObj
 Dim myAvg As NeoTicker.INestedIndicatorObj
@@ -20,6 +19,6 @@ Else
     ItSelf.Success = False
 End If
 ' Always returns 0; the average is shown through Plot(1) instead.
-IDLCallEx = CalculatedValue
+IDLCallEx = 0
 End Function
 End Class
